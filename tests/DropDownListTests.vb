@@ -1,0 +1,18 @@
+Imports Xunit
+
+Public Class DropDownListTests
+
+    <Fact>
+    Public Sub DayMonthAndYearListsStartWithPlaceholder()
+        Dim days = Shops.DropDownListDate.Day(1)
+        Assert.Equal(32, days.Count)
+        Assert.Equal("-- Day --", days(0).Text)
+        Assert.Equal(31, days(31).Value)
+        Dim months = Shops.DropDownListDate.Month(2)
+        Assert.Equal("มกราคม", months(1).Text)
+        Assert.Equal(12, months(12).Value)
+        Dim years = Shops.DropDownListDate.Year(1, 1, 2)
+        Assert.Equal(New Integer() {-1, Now.Year, Now.Year + 1, Now.Year + 2}, years.Select(Function(y) y.Value).ToArray())
+    End Sub
+
+End Class

@@ -26,11 +26,11 @@ mkdir -p "$state"
 if ! mariadb-admin --socket="$state/mysqld.sock" ping >/dev/null 2>&1; then
   [ -d "$state/db/mysql" ] || mariadb-install-db --no-defaults --datadir="$state/db" --user=root >/dev/null
   mariadbd --no-defaults --datadir="$state/db" --user=root --bind-address="$db_server" --port="$db_port" \
-    --socket="$state/mysqld.sock" --lower-case-table-names=1 --skip-name-resolve --log-error="$state/mysqld.log" >/dev/null 2>&1 &
+    --socket="$state/mysqld.sock" --lower-case-table-names=1 --character-set-server=utf8mb4 --skip-name-resolve --log-error="$state/mysqld.log" >/dev/null 2>&1 &
   for i in $(seq 60); do mariadb-admin --socket="$state/mysqld.sock" ping >/dev/null 2>&1 && break; sleep 1; done
 fi
 mariadb --socket="$state/mysqld.sock" <<SQL
-CREATE DATABASE IF NOT EXISTS \`$db_name\` CHARACTER SET utf8mb4;
+CREATE DATABASE IF NOT EXISTS \`$db_name\`;
 CREATE USER IF NOT EXISTS '$db_user'@'%' IDENTIFIED BY '$db_password';
 GRANT ALL ON \`$db_name\`.* TO '$db_user'@'%';
 SQL

@@ -33,9 +33,9 @@ Partial Public Class Shops
             startYear = (Now.Year + 1) - startYear
             endYear = Now.Year + endYear
 
-            ' Only the displayed Text gets the 543 offset. Value always holds the Gregorian year,
+            ' Only the Thai Text gets the 543 offset. Value always holds the Gregorian year,
             ' so stored values do not change with langId.
-            If Not langId = 1 Then
+            If langId = 1 Then
                 startYearNBuddishYear = 0
             Else
                 startYearNBuddishYear = 543

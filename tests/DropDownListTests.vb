@@ -15,4 +15,15 @@ Public Class DropDownListTests
         Assert.Equal(New Integer() {-1, Now.Year, Now.Year + 1, Now.Year + 2}, years.Select(Function(y) y.Value).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub YearShowsBuddhistEraOnlyInThai()
+        Dim english = Shops.DropDownListDate.Year(1, 3)
+        Dim thai = Shops.DropDownListDate.Year(2, 3)
+        Dim years = Enumerable.Range(Now.Year - 2, 4).ToArray()
+        Assert.Equal(New Integer() {-1}.Concat(years), english.Select(Function(y) y.Value))
+        Assert.Equal(New Integer() {-1}.Concat(years), thai.Select(Function(y) y.Value))
+        Assert.Equal(New String() {"-- Year --"}.Concat(years.Select(Function(y) y.ToString())), english.Select(Function(y) y.Text))
+        Assert.Equal(New String() {"-- ปี --"}.Concat(years.Select(Function(y) (y + 543).ToString())), thai.Select(Function(y) y.Text))
+    End Sub
+
 End Class

@@ -16,7 +16,7 @@ ftp_path=${INVENTORY_FTP_PATH:-/upload/}
 state=/var/tmp/clswebinventory
 
 packages="mono-devel libmono-system-web4.0-cil libmono-i18n4.0-all mariadb-server vsftpd"
-missing=$(for p in $packages; do dpkg -s "$p" >/dev/null 2>&1 || echo "$p"; done)
+missing=$(for p in $packages; do dpkg -s "$p" 2>/dev/null | grep -q '^Status: install ok installed' || echo "$p"; done)
 if [ -n "$missing" ]; then
   apt-get update -qq
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $missing >/dev/null

@@ -31,4 +31,11 @@ Friend Module Db
         Next
         Return cnn
     End Function
+
+    ''' <summary>
+    ''' The first column of the query's rows, as integers.
+    ''' </summary>
+    Friend Function Column(cnn As MySqlConnection, sql As String) As Integer()
+        Return Util.List(sql, cnn).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+    End Function
 End Module

@@ -2,10 +2,6 @@ Imports Xunit
 
 Public Class DocumentTests
 
-    Private Shared Function Column(cnn As MySql.Data.MySqlClient.MySqlConnection, sql As String) As Integer()
-        Return Db.Util.List(sql, cnn).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
-    End Function
-
     <Fact>
     Public Sub NewDocumentsAreNumberedByTypeAndMonth()
         Using cnn = Db.Open("document")
@@ -13,7 +9,7 @@ Public Class DocumentTests
             Assert.True(Documents.Document_CreateNewDocument(Db.Util, cnn, 2, 1, 2, New Date(2026, 3, 20), 9, 9))
             Assert.True(Documents.Document_CreateNewDocument(Db.Util, cnn, 3, 1, 5, New Date(2026, 3, 20), 9, 9))
             Assert.True(Documents.Document_CreateNewDocument(Db.Util, cnn, 4, 1, 2, New Date(2026, 4, 1), 9, 9))
-            Assert.Equal({1, 2, 1, 1}, Column(cnn, "SELECT DocumentNumber FROM document ORDER BY DocumentID"))
+            Assert.Equal({1, 2, 1, 1}, Db.Column(cnn, "SELECT DocumentNumber FROM document ORDER BY DocumentID"))
             Dim row = Db.Util.List("SELECT * FROM document WHERE DocumentID=2", cnn).Rows(0)
             Assert.Equal(New Date(2026, 3, 20), CDate(row("DocumentDate")))
             Assert.Equal(1, CInt(row("DocumentStatus")))
@@ -25,7 +21,7 @@ Public Class DocumentTests
         Using cnn = Db.Open("document,MaxDocumentID", "INSERT INTO document (DocumentID,ShopID,DocumentTypeID) VALUES (1,1,2),(3,1,2)")
             Assert.Equal(4, Documents.Document_GetNewDocumentIDFromMaxDocumentID(Db.Util, cnn, 1, 0, 0))
             Assert.Equal(5, Documents.Document_GetNewDocumentIDFromMaxDocumentID(Db.Util, cnn, 1, 0, 0))
-            Assert.Equal({5}, Column(cnn, "SELECT MaxDocumentID FROM MaxDocumentID WHERE ShopID=1 AND IsDocumentOrBatch=0"))
+            Assert.Equal({5}, Db.Column(cnn, "SELECT MaxDocumentID FROM MaxDocumentID WHERE ShopID=1 AND IsDocumentOrBatch=0"))
         End Using
     End Sub
 
@@ -56,7 +52,7 @@ Public Class DocumentTests
     Public Sub TemplateOrderingChangesOnlyTheLineNamed()
         Using cnn = Db.Open("documenttemplatedetail", "INSERT INTO documenttemplatedetail VALUES (1,1,1,1),(1,1,2,2),(1,2,1,3)")
             Assert.True(Documents.SetDocumentTemplateOrdering(Db.Util, cnn, 1, 1, 2, 9))
-            Assert.Equal({1, 9, 3}, Column(cnn, "SELECT TemplateOrdering FROM documenttemplatedetail ORDER BY TemplateShopID, TemplateDetailID"))
+            Assert.Equal({1, 9, 3}, Db.Column(cnn, "SELECT TemplateOrdering FROM documenttemplatedetail ORDER BY TemplateShopID, TemplateDetailID"))
         End Using
     End Sub
 
@@ -95,7 +91,8 @@ Public Class DocumentTests
             Assert.Equal(1, Documents.IsDocumentTemplateUsePriceColumn(Db.Util, cnn, 1, 46))
             Assert.Equal(0, Documents.IsDocumentTemplateUsePriceColumn(Db.Util, cnn, 1, 60))
             Assert.Equal(0, Documents.IsDocumentTemplateUsePriceColumn(Db.Util, cnn, 1, 39))
-            Assert.Equal({1, 9}, {Documents.GetDocumentTemplateSettingForDocumentType(Db.Util, cnn, 3, 1).RemoveZeroAmount, Documents.GetDocumentTemplateSettingForDocumentType(Db.Util, cnn, 3, 1).MaxLenTemplatecode})
+            Dim existing = Documents.GetDocumentTemplateSettingForDocumentType(Db.Util, cnn, 3, 1)
+            Assert.Equal({1, 9}, {existing.RemoveZeroAmount, existing.MaxLenTemplatecode})
             Assert.Equal({1, 39}, Documents.GetDocumentTypeForAddNewTemplateSetting(Db.Util, cnn, 1).Select(Function(t) t.DocumentTypeID))
             Assert.Null(Documents.GetDocumentTemplateSettingForDocumentType(Db.Util, cnn, 39, 1).DocumentTypeName)
         End Using

@@ -140,7 +140,7 @@ Public Class ShopTests
         Using cnn = Db.Open("document,documentbatch",
             "INSERT INTO document (DocumentID,ShopID,DocumentTypeID,CurrentAccessStaff) VALUES (1,1,5,3),(2,1,6,3),(3,1,5,4),(4,1,6,3)",
             "INSERT INTO documentbatch VALUES (1,1,3),(2,1,4)")
-            Dim locks = Function(table As String) Db.Util.List("SELECT CurrentAccessStaff FROM " & table & " ORDER BY 1", cnn).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+            Dim locks = Function(table As String) Db.Column(cnn, "SELECT CurrentAccessStaff FROM " & table & " ORDER BY 1")
             Assert.True(Shops.ClearCurrentStaffAccessDocument(Db.Util, cnn, 3, 5))
             Assert.Equal(New Integer() {0, 3, 3, 4}, locks("document"))
             Assert.True(Shops.ClearCurrentStaffAccessDocument(Db.Util, cnn, 3))

@@ -86,10 +86,10 @@ Public Class Company
                     companyData.CompanyTaxID = ""
                 End If
 
-                ' DeliveryProvince is converted with CInt, not guarded. A null province id throws
-                ' here, and the company fields set above stay in companyData while the call
-                ' returns False.
-                dtProvince = InventoryData.LoadProvinces(objDB, objCnn, CInt(dtCompany.Rows(0).Item("DeliveryProvince")), langID)
+                ' A null province id is not looked up, so dtProvince stays empty.
+                If Not IsDBNull(dtCompany.Rows(0).Item("DeliveryProvince")) Then
+                    dtProvince = InventoryData.LoadProvinces(objDB, objCnn, CInt(dtCompany.Rows(0).Item("DeliveryProvince")), langID)
+                End If
 
                 If Not IsDBNull(dtCompany.Rows(0).Item("DeliveryName")) Then
                     companyData.DeliveryName = dtCompany.Rows(0).Item("DeliveryName")
@@ -111,10 +111,8 @@ Public Class Company
                 Else
                     companyData.DeliveryCity = ""
                 End If
-                ' This assumes the province lookup returned at least one row. An unknown province
-                ' id throws here, so the whole call returns False with the delivery fields only
-                ' partly set.
-                If Not IsDBNull(dtProvince.Rows(0).Item("ProvinceName")) Then
+                ' A null or unknown province id, or one with no row in langID, gives "".
+                If dtProvince.Rows.Count > 0 AndAlso Not IsDBNull(dtProvince.Rows(0).Item("ProvinceName")) Then
                     companyData.DeliveryProvince = dtProvince.Rows(0).Item("ProvinceName")
                 Else
                     companyData.DeliveryProvince = ""
@@ -140,8 +138,8 @@ Public Class Company
             Return True
 
         Catch ex As Exception
-            ' Any failure, including null ids or a missing province row, is turned into a False
-            ' result rather than propagated.
+            ' Any failure, including a null CompanyId, is turned into a False result rather
+            ' than propagated.
             strResultText = ex.Message.ToString()
             Return False
         End Try

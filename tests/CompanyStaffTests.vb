@@ -73,14 +73,15 @@ Public Class CompanyStaffTests
     End Sub
 
     <Fact>
-    Public Sub CompanyInfoFailsWhenDeliveryProvinceIsUnknown()
+    Public Sub CompanyInfoLeavesMissingDeliveryProvinceEmpty()
         Using cnn = Db.Open("companyprofile,provinces", _
             "INSERT INTO provinces VALUES (10,1,'Bangkok')", _
-            "INSERT INTO companyprofile (CompanyID,CompanyName,CompanyProvince,DeliveryProvince) VALUES (3,'Siam Foods',10,77)")
+            "INSERT INTO companyprofile (CompanyID,CompanyName,CompanyProvince,DeliveryName,DeliveryProvince,DeliveryZipCode) VALUES (3,'Siam Foods',10,'Warehouse',NULL,'10110')")
             Dim data As Company_Data = Nothing, message As String = Nothing
-            Assert.False(Company.CompanyInfo(Db.Util, cnn, 3, 1, data, message))
-            Assert.NotEmpty(message)
-            Assert.Equal("Siam Foods", data.CompanyName)
+            Assert.True(Company.CompanyInfo(Db.Util, cnn, 3, 1, data, message), message)
+            Assert.Equal("Warehouse", data.DeliveryName)
+            Assert.Equal("", data.DeliveryProvince)
+            Assert.Equal("10110", data.DeliveryZipCode)
         End Using
     End Sub
 

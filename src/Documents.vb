@@ -293,14 +293,11 @@ Public Class Documents
 
             If FTPOption = FTPOption.UploadFile Then
                 ftpRequest.Method = WebRequestMethods.Ftp.UploadFile
-                Dim ftpreader As StreamReader
-                Dim ftpstream As StreamWriter
-                Dim ftpwriter As StreamWriter = New StreamWriter(ftpRequest.GetRequestStream)
-                ftpstream = ftpwriter
-                ftpreader = New StreamReader(currentPath & FileName)
-                ftpstream.Write(ftpreader.ReadToEnd())
+                ' The file's bytes go as they are, so a binary or non-UTF-8 file arrives unchanged.
+                Dim fileBytes As Byte() = IO.File.ReadAllBytes(currentPath & FileName)
+                Dim ftpstream As Stream = ftpRequest.GetRequestStream
+                ftpstream.Write(fileBytes, 0, fileBytes.Length)
                 ftpstream.Close()
-                ftpreader.Close()
                 ftpResponse = CType(ftpRequest.GetResponse(), FtpWebResponse)
                 ftpResponse.Close()
 

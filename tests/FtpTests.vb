@@ -13,13 +13,15 @@ Public Class FtpTests
 
     <Fact>
     Public Sub UploadSizeDownloadAndDelete()
-        File.WriteAllText(folder & "count.txt", "S01" & vbTab & "M1" & vbTab & "5")
+        ' A text file that is not UTF-8 travels byte for byte.
+        Dim content As Byte() = Encoding.GetEncoding(874).GetBytes("S01" & vbTab & "ข้าว" & vbTab & "5")
+        File.WriteAllBytes(folder & "count.txt", content)
         Dim message As String = ""
         Assert.True(Documents.Document_GetFileFromFTP(server, ftpPath, "anonymous", "", "count.txt", folder, Documents.FTPOption.UploadFile, message), message)
-        Assert.Equal(8L, Documents.Document_GetFileSizeFromFTP(server, ftpPath, "anonymous", "", "count.txt", folder))
+        Assert.Equal(CLng(content.Length), Documents.Document_GetFileSizeFromFTP(server, ftpPath, "anonymous", "", "count.txt", folder))
         File.Delete(folder & "count.txt")
         Assert.True(Documents.Document_GetFileFromFTP(server, ftpPath, "anonymous", "", "count.txt", folder, Documents.FTPOption.DownloadFile, message), message)
-        Assert.Equal("S01" & vbTab & "M1" & vbTab & "5", File.ReadAllText(folder & "count.txt"))
+        Assert.Equal(content, File.ReadAllBytes(folder & "count.txt"))
         Assert.True(Documents.Document_GetFileFromFTP(server, ftpPath, "anonymous", "", "count.txt", folder, Documents.FTPOption.DeleteFile, message), message)
         Assert.False(Documents.Document_GetFileFromFTP(server, ftpPath, "anonymous", "", "count.txt", folder, Documents.FTPOption.DownloadFile, message))
         Assert.Contains("550", message)

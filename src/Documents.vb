@@ -224,7 +224,8 @@ Public Class Documents
 
 
         Catch ex As Exception
-            Return False
+            ' A failed check is no answer, so the caller must not read it as "no initial stock".
+            Throw
         End Try
     End Function
     Public Shared Function Document_GetMaterailForCreateDocumentAddReduce(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String, _

@@ -306,18 +306,18 @@ Public Class Documents
                 ftpRequest.Method = WebRequestMethods.Ftp.DownloadFile
                 ftpResponse = CType(ftpRequest.GetResponse(), FtpWebResponse)
 
-                Dim ftpStream As Stream = ftpResponse.GetResponseStream
+                Using ftpStream As Stream = ftpResponse.GetResponseStream
 
-                Dim Buffer(2047) As Byte
-                Dim outputStream As New FileStream(currentPath & FileName, IO.FileMode.Create)
-                Dim ReadCount As Integer = ftpStream.Read(Buffer, 0, Buffer.Length)
+                    Dim Buffer(2047) As Byte
+                    Using outputStream As New FileStream(currentPath & FileName, IO.FileMode.Create)
+                        Dim ReadCount As Integer = ftpStream.Read(Buffer, 0, Buffer.Length)
 
-                Do While (ReadCount > 0)
-                    outputStream.Write(Buffer, 0, ReadCount)
-                    ReadCount = ftpStream.Read(Buffer, 0, Buffer.Length)
-                Loop
-                outputStream.Close()
-                ftpStream.Close()
+                        Do While (ReadCount > 0)
+                            outputStream.Write(Buffer, 0, ReadCount)
+                            ReadCount = ftpStream.Read(Buffer, 0, Buffer.Length)
+                        Loop
+                    End Using
+                End Using
 
             ElseIf FTPOption = FTPOption.DeleteFile Then
                 ftpRequest.Method = WebRequestMethods.Ftp.DeleteFile
@@ -362,18 +362,18 @@ Public Class Documents
                 ftpRequest.Method = WebRequestMethods.Ftp.DownloadFile
                 ftpResponse = CType(ftpRequest.GetResponse(), FtpWebResponse)
 
-                Dim ftpStream As Stream = ftpResponse.GetResponseStream
+                Using ftpStream As Stream = ftpResponse.GetResponseStream
 
-                Dim Buffer(2047) As Byte
-                Dim outputStream As New FileStream(currentPath & FileName, IO.FileMode.Create)
-                Dim ReadCount As Integer = ftpStream.Read(Buffer, 0, Buffer.Length)
+                    Dim Buffer(2047) As Byte
+                    Using outputStream As New FileStream(currentPath & FileName, IO.FileMode.Create)
+                        Dim ReadCount As Integer = ftpStream.Read(Buffer, 0, Buffer.Length)
 
-                Do While (ReadCount > 0)
-                    outputStream.Write(Buffer, 0, ReadCount)
-                    ReadCount = ftpStream.Read(Buffer, 0, Buffer.Length)
-                Loop
-                outputStream.Close()
-                ftpStream.Close()
+                        Do While (ReadCount > 0)
+                            outputStream.Write(Buffer, 0, ReadCount)
+                            ReadCount = ftpStream.Read(Buffer, 0, Buffer.Length)
+                        Loop
+                    End Using
+                End Using
 
             ElseIf FTPOption = FTPOption.DeleteFile Then
                 ftpRequest.Method = WebRequestMethods.Ftp.DeleteFile
@@ -485,21 +485,21 @@ Public Class Documents
 
         ftpReader = System.IO.File.OpenText(currentPath & fileName & ".txt")
 
-        Do While ftpReader.EndOfStream <> True
-            strReadLine = ftpReader.ReadLine
-            If Trim(strReadLine) <> "" Then
-                dataFtfiesc = New FileTemplateForImportExportStockCount()
-                dataFtfiesc.ShopCode = Split(strReadLine, vbTab)(0)
-                dataFtfiesc.MaterialCode = Split(strReadLine, vbTab)(1)
-                dataFtfiesc.BalanceAmount = CDec(Split(strReadLine, vbTab)(2))
-                dataFtfiesc.CountAmount = CDec(Split(strReadLine, vbTab)(3))
-                dataFtfiesc.MaterialUnitName = Split(strReadLine, vbTab)(4)
-                dataFtfiesc.DiffAmount = dataFtfiesc.CountAmount - dataFtfiesc.BalanceAmount
-                listFtfiesc.Add(dataFtfiesc)
-            End If
-        Loop
-
-        ftpReader.Close()
+        Using ftpReader
+            Do While ftpReader.EndOfStream <> True
+                strReadLine = ftpReader.ReadLine
+                If Trim(strReadLine) <> "" Then
+                    dataFtfiesc = New FileTemplateForImportExportStockCount()
+                    dataFtfiesc.ShopCode = Split(strReadLine, vbTab)(0)
+                    dataFtfiesc.MaterialCode = Split(strReadLine, vbTab)(1)
+                    dataFtfiesc.BalanceAmount = CDec(Split(strReadLine, vbTab)(2))
+                    dataFtfiesc.CountAmount = CDec(Split(strReadLine, vbTab)(3))
+                    dataFtfiesc.MaterialUnitName = Split(strReadLine, vbTab)(4)
+                    dataFtfiesc.DiffAmount = dataFtfiesc.CountAmount - dataFtfiesc.BalanceAmount
+                    listFtfiesc.Add(dataFtfiesc)
+                End If
+            Loop
+        End Using
 
         If listFtfiesc.Count > 0 Then
             For k As Integer = 0 To listFtfiesc.Count - 1
@@ -532,17 +532,17 @@ Public Class Documents
 
         ftpReader = System.IO.File.OpenText(currentPath & fileName & ".txt")
 
-        Do While ftpReader.EndOfStream <> True
-            strReadLine = ftpReader.ReadLine
-            If Trim(strReadLine) <> "" Then
-                dataFtfiesc = New FileTemplateForImportExportStockCount()
-                dataFtfiesc.MaterialCode = Split(strReadLine, vbTab)(0)
-                dataFtfiesc.MaterialName = Split(strReadLine, vbTab)(1)
-                listFtfiesc.Add(dataFtfiesc)
-            End If
-        Loop
-
-        ftpReader.Close()
+        Using ftpReader
+            Do While ftpReader.EndOfStream <> True
+                strReadLine = ftpReader.ReadLine
+                If Trim(strReadLine) <> "" Then
+                    dataFtfiesc = New FileTemplateForImportExportStockCount()
+                    dataFtfiesc.MaterialCode = Split(strReadLine, vbTab)(0)
+                    dataFtfiesc.MaterialName = Split(strReadLine, vbTab)(1)
+                    listFtfiesc.Add(dataFtfiesc)
+                End If
+            Loop
+        End Using
 
         If listFtfiesc.Count > 0 Then
             objDB.sqlExecute("Drop table If exists " & tableName, objCnn)

@@ -695,15 +695,16 @@ Partial Public Class Shops
     ''' </summary>
     Public Shared Function PingHost(ByVal szIPAddress As String) As Boolean
         Try
-            Dim objPing As Ping = New Ping
-            Dim objPingReply As PingReply
+            Using objPing As Ping = New Ping
+                Dim objPingReply As PingReply
 
-            objPingReply = objPing.Send(szIPAddress, 3000)
-            If objPingReply.Status <> IPStatus.Success Then
-                Return False
-            End If
+                objPingReply = objPing.Send(szIPAddress, 3000)
+                If objPingReply.Status <> IPStatus.Success Then
+                    Return False
+                End If
 
-            Return True
+                Return True
+            End Using
         Catch ex As Exception
             Return False
         End Try

@@ -156,7 +156,6 @@ Public Class Company
                             ByRef strResultText As String) As Boolean
         Try
             Dim dtCompany As DataTable
-            Dim dtProvince As New DataTable
 
             companyData = New Company_Data()
 

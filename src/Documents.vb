@@ -35,16 +35,11 @@ Public Class Documents
     Public Shared Function CreateDummyEndingStockByMaterial(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal startDate As Date, _
                                                        ByVal endDate As Date, ByVal shopId As Integer, ByVal materialId As Integer) As DataTable
         Dim strSQL As String = ""
-        Dim dtb As New DataTable
-        Dim dtb2 As New DataTable
-        'Goto check max date of Ending Transfer or Stock Auditing
-       
-        Dim transferDate As Date = startDate
 
         strSQL = "SELECT dd.productid, SUM(dd.unitsmallamount * dt.movementinstock) AS qty" & _
         ",SUM(dd.ProductNetPrice)AS netprice,SUM(dd.ProductTax)AS tax " & _
         "FROM document d, docdetail dd, documenttype dt WHERE d.documentid=dd.documentid AND " & _
-        "d.shopid=dd.shopid AND d.documentdate>=" & CLRUtility.Utilitys.FormatDate(transferDate) & " AND d.documentdate<=" & CLRUtility.Utilitys.FormatDate(endDate) & " AND d.documentstatus=2 AND d.productlevelid= " & shopId & " AND dt.shopid=d.shopid" & _
+        "d.shopid=dd.shopid AND d.documentdate>=" & CLRUtility.Utilitys.FormatDate(startDate) & " AND d.documentdate<=" & CLRUtility.Utilitys.FormatDate(endDate) & " AND d.documentstatus=2 AND d.productlevelid= " & shopId & " AND dt.shopid=d.shopid" & _
         " AND dt.documenttypeid = d.documenttypeid And dt.langid = 2 AND dd.productid=" & materialId & "" & _
         " GROUP BY dd.productid"
 
@@ -53,16 +48,11 @@ Public Class Documents
     Public Shared Function CreateDummyEndingStockAddCostByMaterial(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal startDate As Date, _
                                                        ByVal endDate As Date, ByVal shopId As Integer, ByVal materialId As Integer) As DataTable
         Dim strSQL As String = ""
-        Dim dtb As New DataTable
-        Dim dtb2 As New DataTable
-        'Goto check max date of Ending Transfer or Stock Auditing
-      
-        Dim transferDate As Date = startDate
 
         strSQL = "SELECT dd.productid, SUM(dd.unitsmallamount * dt.movementinstock) AS qty" & _
         ",SUM(dd.ProductNetPrice)AS netprice,SUM(dd.ProductTax)AS tax " & _
         "FROM document d, docdetail dd, documenttype dt WHERE d.documentid=dd.documentid AND " & _
-        "d.shopid=dd.shopid AND dt.documenttypeid IN(2,10,39,47,50) AND d.documentdate>=" & CLRUtility.Utilitys.FormatDate(transferDate) & " AND d.documentdate<=" & CLRUtility.Utilitys.FormatDate(endDate) & " AND d.documentstatus=2 AND d.productlevelid= " & shopId & " AND dt.shopid=d.shopid" & _
+        "d.shopid=dd.shopid AND dt.documenttypeid IN(2,10,39,47,50) AND d.documentdate>=" & CLRUtility.Utilitys.FormatDate(startDate) & " AND d.documentdate<=" & CLRUtility.Utilitys.FormatDate(endDate) & " AND d.documentstatus=2 AND d.productlevelid= " & shopId & " AND dt.shopid=d.shopid" & _
         " AND dt.documenttypeid = d.documenttypeid And dt.langid = 2 AND dd.productid=" & materialId & "" & _
         " GROUP BY dd.productid"
 
@@ -72,7 +62,6 @@ Public Class Documents
                                                            ByVal endDate As Date, ByVal invID As Integer, ByVal materialId As String) As DataTable
         Dim strSQL As String = ""
         Dim dtb As New DataTable
-        Dim dtb2 As New DataTable
         'Goto check max date of Ending Transfer or Stock Auditing
         strSQL = "SELECT MAX(documentdate) AS maxtransferdate FROM document WHERE documenttypeid=10 AND productlevelid=" & invID & " AND documentstatus=2"
 
@@ -106,16 +95,11 @@ Public Class Documents
     Public Shared Function CreateDummyCurrentStockAddCostByMaterial(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal startDate As Date, _
                                                       ByVal endDate As Date, ByVal shopId As Integer, ByVal materialId As Integer) As DataTable
         Dim strSQL As String = ""
-        Dim dtb As New DataTable
-        Dim dtb2 As New DataTable
-        'Goto check max date of Ending Transfer or Stock Auditing
-
-        Dim transferDate As Date = startDate
 
         strSQL = "SELECT dd.productid, SUM(dd.unitsmallamount * dt.movementinstock) AS qty" & _
         ",SUM(dd.ProductNetPrice)AS netprice,SUM(dd.ProductTax)AS tax " & _
         "FROM document d, docdetail dd, documenttype dt WHERE d.documentid=dd.documentid AND " & _
-        "d.shopid=dd.shopid AND dt.documenttypeid IN(2,39,47,50) AND d.documentdate>=" & CLRUtility.Utilitys.FormatDate(transferDate) & " AND d.documentdate<=" & CLRUtility.Utilitys.FormatDate(endDate) & " AND d.documentstatus=2 AND d.productlevelid= " & shopId & " AND dt.shopid=d.shopid" & _
+        "d.shopid=dd.shopid AND dt.documenttypeid IN(2,39,47,50) AND d.documentdate>=" & CLRUtility.Utilitys.FormatDate(startDate) & " AND d.documentdate<=" & CLRUtility.Utilitys.FormatDate(endDate) & " AND d.documentstatus=2 AND d.productlevelid= " & shopId & " AND dt.shopid=d.shopid" & _
         " AND dt.documenttypeid = d.documenttypeid And dt.langid = 2 AND dd.productid=" & materialId & "" & _
         " GROUP BY dd.productid"
 
@@ -125,7 +109,6 @@ Public Class Documents
                                         ByVal endDate As Date, ByVal shopID As Integer) As DataTable
         Dim strSQL As String = ""
         Dim dtb As New DataTable
-        Dim dtb2 As New DataTable
 
         'Goto check max date of Ending Transfer or Stock Auditing
         strSQL = "SELECT MAX(documentdate) AS maxtransferdate FROM document WHERE documenttypeid=10 AND productlevelid=" & shopID & " AND documentstatus=2"
@@ -155,7 +138,6 @@ Public Class Documents
         Dim transferDate As Date
         Dim strSQL As String = ""
         Dim dtb As New DataTable
-        Dim dtb2 As New DataTable
 
         Try
             'Goto check max date of Ending Transfer or Stock Auditing
@@ -231,8 +213,6 @@ Public Class Documents
     Public Shared Function Document_GetMaterailForCreateDocumentAddReduce(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String, _
                                                                ByVal OptionDocument As SearchMaterailFor, ByRef resultText As String) As List(Of FileTemplateForImportExportStockCount)
         Dim strSQL As String = ""
-        Dim hql As String = ""
-        Dim provider As CultureInfo = CultureInfo.InvariantCulture
         Dim dtb As New DataTable
         Dim ListFTFIESC As New List(Of FileTemplateForImportExportStockCount)
         Dim dataFTFIESC As FileTemplateForImportExportStockCount
@@ -394,10 +374,7 @@ Public Class Documents
     Public Shared Function Document_ExportBalanceCountStock(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal currentPath As String, _
                                             ByVal fileName As String, ByVal tableName As String, ByRef resultText As String) As Boolean
         Dim strSQL As String = ""
-        Dim str As String = ""
-        Dim provider As CultureInfo = CultureInfo.InvariantCulture
         Dim dtb As New DataTable
-        Dim dtb2 As New DataTable
         Dim ftpwriter As StreamWriter
         Dim fs As FileStream
         Dim i As Integer = 0
@@ -431,9 +408,6 @@ Public Class Documents
 
     End Function
     Public Shared Function Document_CreateTempCountStock(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal dtStockCount As DataTable, ByVal tableName As String, ByRef dtData As DataTable) As Boolean
-        Dim strSQL As String = ""
-        Dim str As String = ""
-        Dim provider As CultureInfo = CultureInfo.InvariantCulture
         Dim dtb As New DataTable
         dtb = objDB.List("SELECT productlevelid,productlevelcode,productlevelname FROM productlevel WHERE productlevelid=" & shopID, objCnn)
         Dim stringSQL As New System.Text.StringBuilder
@@ -474,9 +448,6 @@ Public Class Documents
     End Function
     Public Shared Function Document_ImportFileCountStock(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal currentPath As String, _
                                               ByVal fileName As String, ByVal tableName As String, ByRef dtData As DataTable, ByRef resultText As String) As Boolean
-        Dim strSQL As String = ""
-        Dim str As String = ""
-        Dim provider As CultureInfo = CultureInfo.InvariantCulture
         Dim dataFtfiesc As FileTemplateForImportExportStockCount
         Dim listFtfiesc As New List(Of FileTemplateForImportExportStockCount)
         Dim ftpReader As StreamReader
@@ -521,9 +492,6 @@ Public Class Documents
     End Function
     Public Shared Function Document_ImportCountStockConfig(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal currentPath As String, _
                                               ByVal fileName As String, ByVal tableName As String, ByVal inventoryID As Integer, ByRef resultText As String) As Boolean
-        Dim strSQL As String = ""
-        Dim str As String = ""
-        Dim provider As CultureInfo = CultureInfo.InvariantCulture
         Dim dataFtfiesc As FileTemplateForImportExportStockCount
         Dim listFtfiesc As New List(Of FileTemplateForImportExportStockCount)
         Dim ftpReader As StreamReader
@@ -583,7 +551,6 @@ Public Class Documents
         Dim dtb As New DataTable
         Dim documentNumber As Integer = 1
 
-        strSQL = New StringBuilder
         strSQL.Append("SELECT MAX(documentnumber)AS number FROM document WHERE documenttypeid=" & documenttypeId & " AND  documentyear=" & documentdate.Year & " AND documentmonth=" & documentdate.Month)
         dtb = objDB.List(strSQL.ToString, objCnn)
 

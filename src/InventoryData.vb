@@ -245,7 +245,6 @@ Friend Class InventoryData
     Friend Shared Function LoadInventoryViewInfo(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal invId As Integer) As DataTable
         Dim sqlQuery As String = ""
         Dim dt As DataTable
-        Dim strCon As String = ""
         sqlQuery = "SELECT inventoryid,inventoryname FROM inventoryview WHERE inventoryid=" & invId
         dt = objDB.List(sqlQuery, objCnn)
         Return dt
@@ -254,7 +253,6 @@ Friend Class InventoryData
     Friend Shared Function LoadInventoryDefault(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection) As DataTable
         Dim sqlQuery As String = ""
         Dim dt As DataTable
-        Dim strCon As String = ""
         ' Filters on IsInv = 1 and Deleted = 0. The role overload below applies neither filter.
         sqlQuery = "SELECT ProductLevelID,ProductLevelCode,ProductLevelName FROM ProductLevel  WHERE IsInv=1 and Deleted=0"
         dt = objDB.List(sqlQuery, objCnn)
@@ -264,7 +262,6 @@ Friend Class InventoryData
     Friend Shared Function LoadInventoryDefault(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer) As DataTable
         Dim sqlQuery As String = ""
         Dim dt As DataTable
-        Dim strCon As String = ""
 
         sqlQuery = "select distinct bb.productlevelid,bb.productlevelcode,bb.productlevelname" & _
         " from staffroleaccessinventory aa inner join productlevel bb" & _

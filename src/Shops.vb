@@ -14,9 +14,6 @@ Partial Public Class Shops
                                          objCnn As MySql.Data.MySqlClient.MySqlConnection, _
                                          invID As Integer) As List(Of Shop_Data)
 
-        Dim intCount As Integer = 0
-        Dim blnFound As Boolean = False
-        Dim intErrCode As Integer
         Dim dtData As DataTable
         Dim invData As Shop_Data
         Dim ls_inventory As List(Of Shop_Data) = New List(Of Shop_Data)
@@ -47,9 +44,6 @@ Partial Public Class Shops
                                          invID As Integer, _
                                          staffRoleID As Integer) As List(Of Shop_Data)
 
-        Dim intCount As Integer = 0
-        Dim blnFound As Boolean = False
-        Dim intErrCode As Integer
         Dim dtData As DataTable
         Dim invData As Shop_Data
         Dim ls_inventory As List(Of Shop_Data) = New List(Of Shop_Data)
@@ -88,9 +82,6 @@ Partial Public Class Shops
                                          staffRoleID As Integer, _
                                          ordering As String) As List(Of Shop_Data)
 
-        Dim intCount As Integer = 0
-        Dim blnFound As Boolean = False
-        Dim intErrCode As Integer
         Dim dtData As DataTable
         Dim invData As Shop_Data
         Dim ls_inventory As List(Of Shop_Data) = New List(Of Shop_Data)
@@ -204,9 +195,6 @@ Partial Public Class Shops
                                          objCnn As MySql.Data.MySqlClient.MySqlConnection, _
                                          invID As Integer) As List(Of Shop_Data)
 
-        Dim intCount As Integer = 0
-        Dim blnFound As Boolean = False
-        Dim intErrCode As Integer
         Dim dtData As DataTable
         Dim invData As Shop_Data
         Dim ls_inventory As List(Of Shop_Data) = New List(Of Shop_Data)
@@ -238,9 +226,6 @@ Partial Public Class Shops
                                          invID As Integer, _
                                          staffRoleID As Integer) As List(Of Shop_Data)
 
-        Dim intCount As Integer = 0
-        Dim blnFound As Boolean = False
-        Dim intErrCode As Integer
         Dim dtData As DataTable
         Dim invData As Shop_Data
         Dim ls_inventory As List(Of Shop_Data) = New List(Of Shop_Data)

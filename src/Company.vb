@@ -140,7 +140,7 @@ Public Class Company
         Catch ex As Exception
             ' Any failure, including a null CompanyId, is turned into a False result rather
             ' than propagated.
-            strResultText = ex.Message.ToString()
+            strResultText = ex.Message
             Return False
         End Try
     End Function
@@ -234,7 +234,7 @@ Public Class Company
             Return True
 
         Catch ex As Exception
-            strResultText = ex.Message.ToString()
+            strResultText = ex.Message
             Return False
         End Try
     End Function

@@ -252,10 +252,6 @@ Public Class Documents
         ftpRequest.UseBinary = True
         Dim ftpResponse As FtpWebResponse = CType(ftpRequest.GetResponse(), FtpWebResponse)
 
-        ftpResponse = CType(ftpRequest.GetResponse(), FtpWebResponse)
-
-        ftpResponse = CType(ftpRequest.GetResponse(), FtpWebResponse)
-
         Dim size As Long = ftpResponse.ContentLength
         ftpResponse.Close()
         Return size
@@ -328,9 +324,7 @@ Public Class Documents
             If FTPOption = FTPOption.UploadFile Then
                 ftpRequest.Method = WebRequestMethods.Ftp.UploadFile
                 Dim ftpreader As StreamReader
-                Dim ftpstream As StreamWriter
-                Dim ftpwriter As StreamWriter = New StreamWriter(ftpRequest.GetRequestStream, System.Text.Encoding.GetEncoding(874))
-                ftpstream = ftpwriter
+                Dim ftpstream As StreamWriter = New StreamWriter(ftpRequest.GetRequestStream, System.Text.Encoding.GetEncoding(874))
                 ftpreader = New StreamReader(currentPath & FileName, System.Text.Encoding.GetEncoding(874))
                 ftpstream.Write(ftpreader.ReadToEnd())
                 ftpstream.Close()
@@ -377,7 +371,6 @@ Public Class Documents
         Dim dtb As New DataTable
         Dim ftpwriter As StreamWriter
         Dim fs As FileStream
-        Dim i As Integer = 0
 
         Try
 
@@ -393,7 +386,7 @@ Public Class Documents
 
             If dtb.Rows.Count > 0 Then
                 For x As Integer = 0 To dtb.Rows.Count - 1
-                    ftpwriter.Write(dtb.Rows(x).Item("ShopCode") & vbTab & dtb.Rows(x).Item("materialcode") & vbTab & dtb.Rows(x).Item("balanceamount") & vbTab & i & vbTab & dtb.Rows(x).Item("unitname") & vbCrLf)
+                    ftpwriter.Write(dtb.Rows(x).Item("ShopCode") & vbTab & dtb.Rows(x).Item("materialcode") & vbTab & dtb.Rows(x).Item("balanceamount") & vbTab & "0" & vbTab & dtb.Rows(x).Item("unitname") & vbCrLf)
                 Next
             End If
 
@@ -799,7 +792,7 @@ Public Class Documents
             strResultText = ""
             Return True
         Catch ex As Exception
-            strResultText = ex.Message.ToString
+            strResultText = ex.Message
             Return False
         End Try
     End Function

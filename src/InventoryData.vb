@@ -56,7 +56,7 @@ Friend Class InventoryData
         strSelect = "SELECT Distinct a.InventoryID, a.InventoryName " & _
                     " FROM inventoryview a INNER JOIN staffroleaccessinventory b ON a.inventoryid=b.ProductLevelID" & _
                     " WHERE b.StaffRoleID=" & staffRoleID & strCon & " order by a.inventoryname"
-        Return objDB.List(strSelect.ToString, objCnn)
+        Return objDB.List(strSelect, objCnn)
     End Function
 
     Friend Shared Function LoadInventoryViewForStock(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByVal ordering As String) As DataTable
@@ -198,7 +198,7 @@ Friend Class InventoryData
         If VendorID <> -1 Then
             strCon = strCon & " AND a.VendorID=" & VendorID
         End If
-        Return objdb.List("select a.*,b.ProvinceName as VendorProvinceName from vendors a inner join provinces b on a.VendorProvince=b.ProvinceID where 0=0 " & strCon.ToString & " and b.LangID=" & LangID, objCnn)
+        Return objdb.List("select a.*,b.ProvinceName as VendorProvinceName from vendors a inner join provinces b on a.VendorProvince=b.ProvinceID where 0=0 " & strCon & " and b.LangID=" & LangID, objCnn)
     End Function
 
     Friend Shared Function LoadCompanyInfo(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal invId As Integer, ByVal langId As Integer) As DataTable

@@ -289,7 +289,7 @@ Partial Public Class Shops
         Catch ex As Exception
             ' On failure invData is already the fresh object, so callers should rely on it only
             ' when True comes back.
-            strResultText = ex.Message.ToString()
+            strResultText = ex.Message
             Return False
         End Try
 
@@ -330,7 +330,7 @@ Partial Public Class Shops
             strResultText = ""
             Return True
         Catch ex As Exception
-            strResultText = ex.Message.ToString()
+            strResultText = ex.Message
             Return False
         End Try
 
@@ -412,7 +412,7 @@ Partial Public Class Shops
             strResultText = ""
             Return True
         Catch ex As Exception
-            strResultText = ex.Message.ToString()
+            strResultText = ex.Message
             Return False
         End Try
 
@@ -479,7 +479,7 @@ Partial Public Class Shops
             strResultText = ""
             Return True
         Catch ex As Exception
-            strResultText = ex.Message.ToString()
+            strResultText = ex.Message
             Return False
         End Try
 
@@ -617,7 +617,7 @@ Partial Public Class Shops
             strResultText = ""
             Return listIPConnData
         Catch ex As Exception
-            strResultText = ex.Message.ToString()
+            strResultText = ex.Message
             Return listIPConnData
         End Try
     End Function

@@ -39,7 +39,7 @@ Public Class Staffs
 
             Return True
         Catch ex As Exception
-            strResultText = ex.Message.ToString
+            strResultText = ex.Message
 
             Return False
         End Try
@@ -86,7 +86,7 @@ Public Class Staffs
 
             Return True
         Catch ex As Exception
-            strResultText = ex.Message.ToString
+            strResultText = ex.Message
 
             Return False
         End Try

@@ -149,7 +149,7 @@ Public Class Vendors
             ' Every failure ends here, including a column name missing from the table, a failed
             ' conversion or a database error. Only the message text goes back to the caller; the
             ' exception itself is not kept.
-            strResultText = ex.Message.ToString
+            strResultText = ex.Message
             Return False
         End Try
 
@@ -278,7 +278,7 @@ Public Class Vendors
         Catch ex As Exception
             ' The message text is the only failure detail the caller gets. vendorData may be
             ' partly filled at this point.
-            strResultText = ex.Message.ToString
+            strResultText = ex.Message
             Return False
         End Try
 
@@ -416,7 +416,7 @@ Public Class Vendors
         Catch ex As Exception
             ' The list is returned as it stood when the exception occurred, together with the
             ' message.
-            strResultText = ex.Message.ToString
+            strResultText = ex.Message
             Return False
         End Try
 

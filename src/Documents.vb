@@ -775,7 +775,7 @@ Public Class Documents
             Dim dtb As DataTable
             listDocumentTypeGroupData = New List(Of DocumentTypeGroup_Data)
 
-            dtb = InventoryData.LoadDocumentTypGroup(objDB, objCnn)
+            dtb = InventoryData.LoadDocumentTypeGroup(objDB, objCnn)
             If (dtb.Rows.Count > 0) Then
                 For i As Integer = 0 To dtb.Rows.Count - 1
                     documentTypeGroup_Data = New DocumentTypeGroup_Data
@@ -825,17 +825,17 @@ Public Class Documents
 
 #End Region
 
-#Region " Comboobx "
+#Region " Combobox "
     Public Shared Function Status(ByVal langID As Integer) As List(Of ListItem_Data)
         Dim textData, textDataThai As String()
-        Dim vauleData, vauleDataThai As Integer()
+        Dim valueData, valueDataThai As Integer()
         Dim list As List(Of ListItem_Data)
         Dim data As ListItem_Data
         textData = New String() {"-- All --", "Working Document", "Approved Document", "Cancel Document", "Refered Document", "Finish Document"}
-        vauleData = New Integer() {-1, 1, 2, 99, 3, 4}
+        valueData = New Integer() {-1, 1, 2, 99, 3, 4}
 
         textDataThai = New String() {"-- แสดงทั้งหมด --", "แก้ไขเอกสาร", "อนุมัติเอกสาร", "ยกเลิกเอกสาร", "เคยมีการรับเอกสาร", "รับเอกสารเรียบร้อยแล้ว"}
-        vauleDataThai = New Integer() {-1, 1, 2, 99, 3, 4}
+        valueDataThai = New Integer() {-1, 1, 2, 99, 3, 4}
 
         list = New List(Of ListItem_Data)
         Select Case langID
@@ -843,21 +843,21 @@ Public Class Documents
                 For i As Integer = 0 To 5
                     data = New ListItem_Data
                     data.Text = textData(i)
-                    data.Value = vauleData(i)
+                    data.Value = valueData(i)
                     list.Add(data)
                 Next
             Case 2
                 For i As Integer = 0 To 5
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
             Case Else
                 For i As Integer = 0 To 5
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
         End Select
@@ -865,14 +865,14 @@ Public Class Documents
     End Function
     Public Shared Function StatusTransfer(ByVal langID As Integer) As List(Of ListItem_Data)
         Dim textData, textDataThai As String()
-        Dim vauleData, vauleDataThai As Integer()
+        Dim valueData, valueDataThai As Integer()
         Dim list As List(Of ListItem_Data)
         Dim data As ListItem_Data
         textData = New String() {"-- All --", "Working Document", "Approved Document", "Cancel Document", "Refered Document"}
-        vauleData = New Integer() {-1, 1, 2, 99, 3}
+        valueData = New Integer() {-1, 1, 2, 99, 3}
 
         textDataThai = New String() {"-- แสดงทั้งหมด --", "แก้ไขเอกสาร", "อนุมัติเอกสาร", "ยกเลิกเอกสาร", "เคยมีการรับเอกสาร"}
-        vauleDataThai = New Integer() {-1, 1, 2, 99, 3}
+        valueDataThai = New Integer() {-1, 1, 2, 99, 3}
 
         list = New List(Of ListItem_Data)
         Select Case langID
@@ -880,21 +880,21 @@ Public Class Documents
                 For i As Integer = 0 To 4
                     data = New ListItem_Data
                     data.Text = textData(i)
-                    data.Value = vauleData(i)
+                    data.Value = valueData(i)
                     list.Add(data)
                 Next
             Case 2
                 For i As Integer = 0 To 4
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
             Case Else
                 For i As Integer = 0 To 4
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
         End Select
@@ -902,14 +902,14 @@ Public Class Documents
     End Function
     Public Shared Function StatusForPORO(ByVal langID As Integer) As List(Of ListItem_Data)
         Dim textData, textDataThai As String()
-        Dim vauleData, vauleDataThai As Integer()
+        Dim valueData, valueDataThai As Integer()
         Dim list As List(Of ListItem_Data)
         Dim data As ListItem_Data
         textData = New String() {"-- All --", "Working Document", "Approved Document", "Cancel Document", "Refered Document", "Finish Document"}
-        vauleData = New Integer() {-1, 1, 2, 99, 3, 4}
+        valueData = New Integer() {-1, 1, 2, 99, 3, 4}
 
         textDataThai = New String() {"-- แสดงทั้งหมด --", "แก้ไขเอกสาร", "อนุมัติเอกสาร", "ยกเลิกเอกสาร", "เคยมีการรับเอกสาร", "รับเอกสารเรียบร้อยแล้ว"}
-        vauleDataThai = New Integer() {-1, 1, 2, 99, 3, 4}
+        valueDataThai = New Integer() {-1, 1, 2, 99, 3, 4}
 
         list = New List(Of ListItem_Data)
         Select Case langID
@@ -917,21 +917,21 @@ Public Class Documents
                 For i As Integer = 0 To 5
                     data = New ListItem_Data
                     data.Text = textData(i)
-                    data.Value = vauleData(i)
+                    data.Value = valueData(i)
                     list.Add(data)
                 Next
             Case 2
                 For i As Integer = 0 To 5
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
             Case Else
                 For i As Integer = 0 To 5
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
         End Select
@@ -939,22 +939,22 @@ Public Class Documents
     End Function
     Public Shared Function Status(ByVal langID As Integer, ByVal action As ActionForm) As List(Of ListItem_Data)
         Dim textData, textDataThai As String()
-        Dim vauleData, vauleDataThai As Integer()
+        Dim valueData, valueDataThai As Integer()
         Dim list As List(Of ListItem_Data)
         Dim data As ListItem_Data
         Select Case action
             Case ActionForm.SearchPRForCreatePO
                 textData = New String() {"Select :", "Not Refered Document", "PR "}
-                vauleData = New Integer() {-1, 2, 3}
+                valueData = New Integer() {-1, 2, 3}
 
                 textDataThai = New String() {"เลือก :", "ยังไม่เคยนำไปสร้างเอกสาร", "เอกสารสร้างสั่งซื้อไปแล้ว"}
-                vauleDataThai = New Integer() {-1, 2, 3}
+                valueDataThai = New Integer() {-1, 2, 3}
             Case Else
                 textData = New String() {"Select :", "Not Refered Document", "PO "}
-                vauleData = New Integer() {-1, 2, 3}
+                valueData = New Integer() {-1, 2, 3}
 
                 textDataThai = New String() {"เลือก :", "ยังไม่เคยมีการรับเอกสาร", "เอกสารค้างรับสินค้า"}
-                vauleDataThai = New Integer() {-1, 2, 3}
+                valueDataThai = New Integer() {-1, 2, 3}
 
         End Select
 
@@ -964,21 +964,21 @@ Public Class Documents
                 For i As Integer = 0 To 2
                     data = New ListItem_Data
                     data.Text = textData(i)
-                    data.Value = vauleData(i)
+                    data.Value = valueData(i)
                     list.Add(data)
                 Next
             Case 2
                 For i As Integer = 0 To 2
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
             Case Else
                 For i As Integer = 0 To 2
                     data = New ListItem_Data
                     data.Text = textDataThai(i)
-                    data.Value = vauleDataThai(i)
+                    data.Value = valueDataThai(i)
                     list.Add(data)
                 Next
         End Select

@@ -316,7 +316,7 @@ Friend Class InventoryData
         Return objDB.List("select distinct documenttypeid,documenttypename from documenttype where Langid=2", objCnn)
     End Function
 
-    Friend Shared Function LoadDocumentTypGroup(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection) As DataTable
+    Friend Shared Function LoadDocumentTypeGroup(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection) As DataTable
         Return objDB.List("select DocumentTypeGroupID,GroupName from documenttypegroup order by ordering", objCnn)
     End Function
 
@@ -386,7 +386,7 @@ Friend Class InventoryData
         Return objDB.List("select comefromdocumenttypeid,description from documenttypeproperty where documenttypeid=" & docTypeParent, objCnn)
     End Function
 
-    Friend Shared Function LoadPermissionItmeInfo(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByVal langID As Integer) As DataSet
+    Friend Shared Function LoadPermissionItemInfo(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByVal langID As Integer) As DataSet
         Dim ds As New DataSet
         Dim dtPermissionGroup As New DataTable
         Dim dtPermissionItem As New DataTable

@@ -21,7 +21,7 @@ Public Class Permission
         Dim lstPermissionGroupItem As New List(Of PermissionGroup_Data)
         Dim lstPermissionItem As List(Of PermissionItem_Data)
 
-        dsPermissionItem = InventoryData.LoadPermissionItmeInfo(objDB, objCnn, staffRoleID, langID)
+        dsPermissionItem = InventoryData.LoadPermissionItemInfo(objDB, objCnn, staffRoleID, langID)
         ' Both tables must exist under these names, because the row count below is read without a
         ' check.
         dtPermissionGroup = dsPermissionItem.Tables("PermissionGroup")

@@ -25,7 +25,7 @@ Partial Public Class Shops
         Public Shared Function Year(langId As Integer, startYear As Integer, endYear As Integer) As List(Of DropDownListDate_Data)
             Dim i As Integer
             Dim yearIndex As Integer
-            Dim startYearNBuddishYear As Integer
+            Dim buddhistEraOffset As Integer
             Dim yearList As List(Of DropDownListDate_Data) = New List(Of DropDownListDate_Data)
 
             ' startYear counts the current year itself, so 1 starts at this year and 3 starts two
@@ -36,9 +36,9 @@ Partial Public Class Shops
             ' Only the Thai Text gets the 543 offset. Value always holds the Gregorian year,
             ' so stored values do not change with langId.
             If langId = 1 Then
-                startYearNBuddishYear = 0
+                buddhistEraOffset = 0
             Else
-                startYearNBuddishYear = 543
+                buddhistEraOffset = 543
             End If
 
             Dim emp As DropDownListDate_Data = New DropDownListDate_Data
@@ -54,7 +54,7 @@ Partial Public Class Shops
             i = startYear
             For yearIndex = startYear To endYear
                 Dim data As DropDownListDate_Data = New DropDownListDate_Data
-                data.Text = (i + startYearNBuddishYear).ToString
+                data.Text = (i + buddhistEraOffset).ToString
                 data.Value = i
                 yearList.Add(data)
                 i = i + 1

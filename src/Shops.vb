@@ -116,19 +116,19 @@ Partial Public Class Shops
                                          staffRoleID As Integer) As List(Of Shop_Data)
 
         Dim pass As Boolean
-        Dim asgined As Boolean
+        Dim assigned As Boolean
         Dim dtData As DataTable
         Dim invData As Shop_Data
         Dim ls_inventory As List(Of Shop_Data) = New List(Of Shop_Data)
         dtData = InventoryData.LoadInventoryGroupByMasterShopForStock(objDB, objCnn, staffRoleID)
 
         If dtData.Rows.Count > 0 Then
-            asgined = False
+            assigned = False
             For i As Integer = 0 To dtData.Rows.Count - 1 Step 1
                 If (dtData.Rows(i)("MasterShop") = 0) Then
-                    If (asgined = False) Then
+                    If (assigned = False) Then
                         pass = True
-                        asgined = True
+                        assigned = True
                     Else
                         pass = False
                     End If

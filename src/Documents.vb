@@ -214,8 +214,8 @@ Public Class Documents
                                                                ByVal OptionDocument As SearchMaterailFor, ByRef resultText As String) As List(Of FileTemplateForImportExportStockCount)
         Dim strSQL As String = ""
         Dim dtb As New DataTable
-        Dim ListFTFIESC As New List(Of FileTemplateForImportExportStockCount)
-        Dim dataFTFIESC As FileTemplateForImportExportStockCount
+        Dim stockCountLines As New List(Of FileTemplateForImportExportStockCount)
+        Dim stockCountLine As FileTemplateForImportExportStockCount
 
         If (OptionDocument = SearchMaterailFor.Add) Then
             strSQL = "SELECT * FROM " & tableName & " WHERE diffamount >0;"
@@ -227,22 +227,22 @@ Public Class Documents
             dtb = objDB.List(strSQL, objCnn)
             If dtb.Rows.Count > 0 Then
                 For i As Integer = 0 To dtb.Rows.Count - 1
-                    dataFTFIESC = New FileTemplateForImportExportStockCount()
-                    dataFTFIESC.ShopCode = dtb.Rows(i).Item("ShopCode")
-                    dataFTFIESC.MaterialID = dtb.Rows(i).Item("MaterialID")
-                    dataFTFIESC.MaterialCode = dtb.Rows(i).Item("MaterialCode")
-                    dataFTFIESC.BalanceAmount = dtb.Rows(i).Item("BalanceAmount")
-                    dataFTFIESC.CountAmount = dtb.Rows(i).Item("CountAmount")
-                    dataFTFIESC.UnitLargeID = dtb.Rows(i).Item("UnitLargeID")
-                    dataFTFIESC.DiffAmount = dtb.Rows(i).Item("diffamount")
-                    ListFTFIESC.Add(dataFTFIESC)
+                    stockCountLine = New FileTemplateForImportExportStockCount()
+                    stockCountLine.ShopCode = dtb.Rows(i).Item("ShopCode")
+                    stockCountLine.MaterialID = dtb.Rows(i).Item("MaterialID")
+                    stockCountLine.MaterialCode = dtb.Rows(i).Item("MaterialCode")
+                    stockCountLine.BalanceAmount = dtb.Rows(i).Item("BalanceAmount")
+                    stockCountLine.CountAmount = dtb.Rows(i).Item("CountAmount")
+                    stockCountLine.UnitLargeID = dtb.Rows(i).Item("UnitLargeID")
+                    stockCountLine.DiffAmount = dtb.Rows(i).Item("diffamount")
+                    stockCountLines.Add(stockCountLine)
                 Next
             End If
         Catch ex As Exception
             resultText = ex.Message
         End Try
 
-        Return ListFTFIESC
+        Return stockCountLines
     End Function
 
     Public Shared Function Document_GetFileSizeFromFTP(ByVal FTPServer As String, ByVal FTPPathName As String, ByVal FTPUserName As String, ByVal FTPPassword As String, ByVal FileName As String, ByVal currentPath As String) As Long
@@ -323,12 +323,12 @@ Public Class Documents
 
             If FTPOption = FTPOption.UploadFile Then
                 ftpRequest.Method = WebRequestMethods.Ftp.UploadFile
-                Dim ftpreader As StreamReader
+                Dim fileReader As StreamReader
                 Dim ftpstream As StreamWriter = New StreamWriter(ftpRequest.GetRequestStream, System.Text.Encoding.GetEncoding(874))
-                ftpreader = New StreamReader(currentPath & FileName, System.Text.Encoding.GetEncoding(874))
-                ftpstream.Write(ftpreader.ReadToEnd())
+                fileReader = New StreamReader(currentPath & FileName, System.Text.Encoding.GetEncoding(874))
+                ftpstream.Write(fileReader.ReadToEnd())
                 ftpstream.Close()
-                ftpreader.Close()
+                fileReader.Close()
                 ftpResponse = CType(ftpRequest.GetResponse(), FtpWebResponse)
                 ftpResponse.Close()
 
@@ -369,7 +369,7 @@ Public Class Documents
                                             ByVal fileName As String, ByVal tableName As String, ByRef resultText As String) As Boolean
         Dim strSQL As String = ""
         Dim dtb As New DataTable
-        Dim ftpwriter As StreamWriter
+        Dim fileWriter As StreamWriter
         Dim fs As FileStream
 
         Try
@@ -382,15 +382,15 @@ Public Class Documents
             End If
 
             fs = New System.IO.FileStream(currentPath & fileName & ".txt", System.IO.FileMode.Append, System.IO.FileAccess.Write, System.IO.FileShare.Write)
-            ftpwriter = New StreamWriter(fs)
+            fileWriter = New StreamWriter(fs)
 
             If dtb.Rows.Count > 0 Then
                 For x As Integer = 0 To dtb.Rows.Count - 1
-                    ftpwriter.Write(dtb.Rows(x).Item("ShopCode") & vbTab & dtb.Rows(x).Item("materialcode") & vbTab & dtb.Rows(x).Item("balanceamount") & vbTab & "0" & vbTab & dtb.Rows(x).Item("unitname") & vbCrLf)
+                    fileWriter.Write(dtb.Rows(x).Item("ShopCode") & vbTab & dtb.Rows(x).Item("materialcode") & vbTab & dtb.Rows(x).Item("balanceamount") & vbTab & "0" & vbTab & dtb.Rows(x).Item("unitname") & vbCrLf)
                 Next
             End If
 
-            ftpwriter.Close()
+            fileWriter.Close()
 
             Return True
         Catch ex As Exception
@@ -441,33 +441,33 @@ Public Class Documents
     End Function
     Public Shared Function Document_ImportFileCountStock(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal currentPath As String, _
                                               ByVal fileName As String, ByVal tableName As String, ByRef dtData As DataTable, ByRef resultText As String) As Boolean
-        Dim dataFtfiesc As FileTemplateForImportExportStockCount
-        Dim listFtfiesc As New List(Of FileTemplateForImportExportStockCount)
-        Dim ftpReader As StreamReader
+        Dim stockCountLine As FileTemplateForImportExportStockCount
+        Dim stockCountLines As New List(Of FileTemplateForImportExportStockCount)
+        Dim fileReader As StreamReader
         Dim strReadLine As String
         Dim stringSQL As New System.Text.StringBuilder
 
-        ftpReader = System.IO.File.OpenText(currentPath & fileName & ".txt")
+        fileReader = System.IO.File.OpenText(currentPath & fileName & ".txt")
 
-        Using ftpReader
-            Do While ftpReader.EndOfStream <> True
-                strReadLine = ftpReader.ReadLine
+        Using fileReader
+            Do While fileReader.EndOfStream <> True
+                strReadLine = fileReader.ReadLine
                 If Trim(strReadLine) <> "" Then
-                    dataFtfiesc = New FileTemplateForImportExportStockCount()
-                    dataFtfiesc.ShopCode = Split(strReadLine, vbTab)(0)
-                    dataFtfiesc.MaterialCode = Split(strReadLine, vbTab)(1)
-                    dataFtfiesc.BalanceAmount = CDec(Split(strReadLine, vbTab)(2))
-                    dataFtfiesc.CountAmount = CDec(Split(strReadLine, vbTab)(3))
-                    dataFtfiesc.MaterialUnitName = Split(strReadLine, vbTab)(4)
-                    dataFtfiesc.DiffAmount = dataFtfiesc.CountAmount - dataFtfiesc.BalanceAmount
-                    listFtfiesc.Add(dataFtfiesc)
+                    stockCountLine = New FileTemplateForImportExportStockCount()
+                    stockCountLine.ShopCode = Split(strReadLine, vbTab)(0)
+                    stockCountLine.MaterialCode = Split(strReadLine, vbTab)(1)
+                    stockCountLine.BalanceAmount = CDec(Split(strReadLine, vbTab)(2))
+                    stockCountLine.CountAmount = CDec(Split(strReadLine, vbTab)(3))
+                    stockCountLine.MaterialUnitName = Split(strReadLine, vbTab)(4)
+                    stockCountLine.DiffAmount = stockCountLine.CountAmount - stockCountLine.BalanceAmount
+                    stockCountLines.Add(stockCountLine)
                 End If
             Loop
         End Using
 
-        If listFtfiesc.Count > 0 Then
-            For k As Integer = 0 To listFtfiesc.Count - 1
-                stringSQL.Append("UPDATE " & tableName & " SET countamount=" & listFtfiesc(k).CountAmount & ",diffamount=" & listFtfiesc(k).DiffAmount & " WHERE  materialcode='" & MySqlHelper.EscapeString(listFtfiesc(k).MaterialCode) & "';")
+        If stockCountLines.Count > 0 Then
+            For k As Integer = 0 To stockCountLines.Count - 1
+                stringSQL.Append("UPDATE " & tableName & " SET countamount=" & stockCountLines(k).CountAmount & ",diffamount=" & stockCountLines(k).DiffAmount & " WHERE  materialcode='" & MySqlHelper.EscapeString(stockCountLines(k).MaterialCode) & "';")
             Next
 
             Try
@@ -485,32 +485,32 @@ Public Class Documents
     End Function
     Public Shared Function Document_ImportCountStockConfig(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal currentPath As String, _
                                               ByVal fileName As String, ByVal tableName As String, ByVal inventoryID As Integer, ByRef resultText As String) As Boolean
-        Dim dataFtfiesc As FileTemplateForImportExportStockCount
-        Dim listFtfiesc As New List(Of FileTemplateForImportExportStockCount)
-        Dim ftpReader As StreamReader
+        Dim stockCountLine As FileTemplateForImportExportStockCount
+        Dim stockCountLines As New List(Of FileTemplateForImportExportStockCount)
+        Dim fileReader As StreamReader
         Dim strReadLine As String
         Dim stringSQL As New System.Text.StringBuilder
 
-        ftpReader = System.IO.File.OpenText(currentPath & fileName & ".txt")
+        fileReader = System.IO.File.OpenText(currentPath & fileName & ".txt")
 
-        Using ftpReader
-            Do While ftpReader.EndOfStream <> True
-                strReadLine = ftpReader.ReadLine
+        Using fileReader
+            Do While fileReader.EndOfStream <> True
+                strReadLine = fileReader.ReadLine
                 If Trim(strReadLine) <> "" Then
-                    dataFtfiesc = New FileTemplateForImportExportStockCount()
-                    dataFtfiesc.MaterialCode = Split(strReadLine, vbTab)(0)
-                    dataFtfiesc.MaterialName = Split(strReadLine, vbTab)(1)
-                    listFtfiesc.Add(dataFtfiesc)
+                    stockCountLine = New FileTemplateForImportExportStockCount()
+                    stockCountLine.MaterialCode = Split(strReadLine, vbTab)(0)
+                    stockCountLine.MaterialName = Split(strReadLine, vbTab)(1)
+                    stockCountLines.Add(stockCountLine)
                 End If
             Loop
         End Using
 
-        If listFtfiesc.Count > 0 Then
+        If stockCountLines.Count > 0 Then
             objDB.sqlExecute("Drop table If exists " & tableName, objCnn)
             objDB.sqlExecute("CREATE TABLE " & tableName & "(materialcode NVARCHAR(100),materialname NVARCHAR(100));", objCnn)
 
-            For k As Integer = 0 To listFtfiesc.Count - 1
-                stringSQL.Append("INSERT INTO " & tableName & "(materialcode,materialname)VALUE('" & MySqlHelper.EscapeString(listFtfiesc(k).MaterialCode) & "','" & MySqlHelper.EscapeString(listFtfiesc(k).MaterialName) & "');")
+            For k As Integer = 0 To stockCountLines.Count - 1
+                stringSQL.Append("INSERT INTO " & tableName & "(materialcode,materialname)VALUE('" & MySqlHelper.EscapeString(stockCountLines(k).MaterialCode) & "','" & MySqlHelper.EscapeString(stockCountLines(k).MaterialName) & "');")
             Next
 
             Try

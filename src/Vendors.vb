@@ -103,12 +103,6 @@ Public Class Vendors
                     vendorData.VendorTelephone = ""
                 End If
 
-                If Not IsDBNull(DtVendor.Rows(0)("VendorTelephone")) Then
-                    vendorData.VendorTelephone = DtVendor.Rows(0)("VendorTelephone")
-                Else
-                    vendorData.VendorTelephone = ""
-                End If
-
                 If Not IsDBNull(DtVendor.Rows(0)("VendorMobile")) Then
                     vendorData.VendorMobile = DtVendor.Rows(0)("VendorMobile")
                 Else
@@ -237,12 +231,6 @@ Public Class Vendors
                     vendorData.VendorTelephone = ""
                 End If
 
-                If Not IsDBNull(DtVendor.Rows(0)("VendorTelephone")) Then
-                    vendorData.VendorTelephone = DtVendor.Rows(0)("VendorTelephone")
-                Else
-                    vendorData.VendorTelephone = ""
-                End If
-
                 If Not IsDBNull(DtVendor.Rows(0)("VendorMobile")) Then
                     vendorData.VendorMobile = DtVendor.Rows(0)("VendorMobile")
                 Else
@@ -362,12 +350,6 @@ Public Class Vendors
                         vendorData.VendorZipCode = DtVendor.Rows(index)("VendorZipCode")
                     Else
                         vendorData.VendorZipCode = ""
-                    End If
-
-                    If Not IsDBNull(DtVendor.Rows(index)("VendorTelephone")) Then
-                        vendorData.VendorTelephone = DtVendor.Rows(index)("VendorTelephone")
-                    Else
-                        vendorData.VendorTelephone = ""
                     End If
 
                     If Not IsDBNull(DtVendor.Rows(index)("VendorTelephone")) Then

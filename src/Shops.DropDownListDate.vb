@@ -23,7 +23,6 @@ Partial Public Class Shops
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Shared Function Year(langId As Integer, startYear As Integer, endYear As Integer) As List(Of DropDownListDate_Data)
-            Dim i As Integer
             Dim yearIndex As Integer
             Dim buddhistEraOffset As Integer
             Dim yearList As List(Of DropDownListDate_Data) = New List(Of DropDownListDate_Data)
@@ -51,13 +50,11 @@ Partial Public Class Shops
             emp.Value = -1
             yearList.Add(emp)
 
-            i = startYear
             For yearIndex = startYear To endYear
                 Dim data As DropDownListDate_Data = New DropDownListDate_Data
-                data.Text = (i + buddhistEraOffset).ToString
-                data.Value = i
+                data.Text = (yearIndex + buddhistEraOffset).ToString
+                data.Value = yearIndex
                 yearList.Add(data)
-                i = i + 1
             Next
 
             Return yearList
